@@ -1,0 +1,45 @@
+Imports System.Xml, System.IO
+
+Public Class XMLClientConfigEditor
+
+    Dim _File As String
+
+    Public Sub New(ByVal File As String)
+        _File = File
+    End Sub
+
+    ''' <summary>
+    ''' Returns the first element named ID's content, or Nothing if absent.
+    ''' </summary>
+    Public Function ReadNode(ByVal ID As String)
+        Dim content As String = GetAllText()
+
+        Using reader As StringReader = New StringReader(content)
+            Using xml = XmlReader.Create(reader)
+                While xml.Read()
+                    If xml.IsStartElement(ID) Then
+                        Dim langID As String = xml.ReadElementContentAsString()
+                        Return langID
+                    End If
+                End While
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Matches only the literal "&lt;ID&gt;old&lt;/ID&gt;" text, so attributes or escaped
+    ''' characters leave the file unchanged; text goes in unescaped.
+    ''' </summary>
+    Public Sub WriteNode(ByVal ID As String, ByVal text As String)
+        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<" & ID & ">" & ReadNode(ID) & "</" & ID & ">", "<" & ID & ">" & text & "</" & ID & ">")
+        My.Computer.FileSystem.WriteAllText(_File, contents, False)
+
+    End Sub
+
+    Private Function GetAllText()
+
+        Return System.IO.File.ReadAllText(_File)
+
+    End Function
+
+End Class

@@ -1,0 +1,47 @@
+Imports System.Xml, System.IO
+
+Public Class XMLLangEditor
+
+    Dim _File As String
+
+    Public Sub New(ByVal File As String)
+        _File = File
+    End Sub
+
+    ''' <summary>
+    ''' Returns the content of the first string element whose id attribute equals ID, or Nothing if
+    ''' none does.
+    ''' </summary>
+    Public Function ReadNode(ByVal ID As String)
+        Dim content As String = GetAllText()
+
+        Using reader As StringReader = New StringReader(content)
+            Using xml = XmlReader.Create(reader)
+                While xml.Read()
+                    If xml.IsStartElement("string") Then
+                        Dim langid As String = xml.GetAttribute("id")
+                        If langid = ID Then
+                            Dim data As String = xml.ReadElementContentAsString()
+                            Return data
+                        End If
+                    End If
+                End While
+            End Using
+        End Using
+    End Function
+
+    Public Sub WriteNode(ByVal ID As String, ByVal text As String)
+        ' Only matches a tag spelled exactly <string id="ID"> with no other attributes; every such
+        ' occurrence is replaced.
+        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<string id=""" & ID & """>" & ReadNode(ID) & "</string>", "<string id=""" & ID & """>" & text & "</string>")
+        My.Computer.FileSystem.WriteAllText(_File, contents, False)
+
+    End Sub
+
+    Private Function GetAllText()
+
+        Return System.IO.File.ReadAllText(_File)
+
+    End Function
+
+End Class
