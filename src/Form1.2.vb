@@ -13,6 +13,7 @@ Public Class Form1
     Private WithEvents zip1 As Ionic.Zip.ZipFile
     Private versioninfo As String = ""
     Dim currentname As String = ""
+    Private downloaderror As Exception
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ini = New TextStream(My.Application.Info.DirectoryPath & "\config.ini")
         Me.Text = xml.ReadNode("gamename")
@@ -57,10 +58,14 @@ Public Class Form1
 
     Private Sub cinfo_DownloadStringCompleted(sender As Object, e As DownloadStringCompletedEventArgs) Handles cinfo.DownloadStringCompleted
 
-        News.Text = e.Result
+        News.Text = If(e.Error Is Nothing, e.Result, e.Error.Message)
     End Sub
 
     Private Sub cversion_DownloadStringCompleted(sender As Object, e As DownloadStringCompletedEventArgs) Handles cversion.DownloadStringCompleted
+        If e.Error IsNot Nothing Then
+            Info.Text = e.Error.Message
+            Return
+        End If
         processversion(e.Result)
         ColoredButton1.Enabled = True
         ColoredButton2.Enabled = True
@@ -71,10 +76,12 @@ Public Class Form1
         Dim cversion As String = ini.GetVar("config", "version")
         Dim download As String() = text.Split(";")
         ColoredProgressBar2.Maximum = download.Count
+        ColoredProgressBar2.Value = 0
+        downloaderror = Nothing
         For Each fl In download
             If fl.ToLower().Trim().Trim(Environment.NewLine).StartsWith("unzip|") Then
                 Dim splits As String() = fl.Split("|"c)
-                If cversion < splits(1) Then
+                If Val(cversion) < Val(splits(1)) Then
                     completeddownload = False
                     cdownloader.DownloadFileAsync(New Uri(splits(2)), My.Application.Info.DirectoryPath & "\download.zip")
                     currentname = splits(2).Substring(splits(2).LastIndexOf("/") + 1)
@@ -82,10 +89,11 @@ Public Class Form1
                     Do Until completeddownload = True
                         Windows.Forms.Application.DoEvents()
                     Loop
+                    If downloaderror IsNot Nothing Then Exit For
                 End If
             ElseIf fl.ToLower().Trim().StartsWith("setversion|") Then
                 Dim splits As String() = fl.Split("|"c)
-                If cversion < splits(1) Then
+                If Val(cversion) < Val(splits(1)) Then
                     cversion = splits(1)
                     ini.PutVar("config", "version", cversion)
 
@@ -96,7 +104,7 @@ Public Class Form1
             ColoredProgressBar2.Value += 1
         Next
 
-        Info.Text = "Done"
+        Info.Text = If(downloaderror Is Nothing, "Done", downloaderror.Message)
     End Sub
 
     Private Sub cdownloader_DownloadProgressChanged(ByVal sender As Object, ByVal e As DownloadProgressChangedEventArgs) Handles cdownloader.DownloadProgressChanged
@@ -109,7 +117,8 @@ Public Class Form1
     Private Sub cdownloader_DownloadFileCompleted(sender As Object, e As AsyncCompletedEventArgs) Handles cdownloader.DownloadFileCompleted
         completeddownload = True
         cdownloader.Dispose()
-        Unzip()
+        downloaderror = e.Error
+        If e.Error Is Nothing Then Unzip()
     End Sub
     Private Sub Unzip()
         Dim ZipToUnpack As String = My.Application.Info.DirectoryPath & "\download.zip"
@@ -119,7 +128,9 @@ Public Class Form1
                            AddressOf MyExtractProgress
             Dim e As Ionic.Zip.ZipEntry
             For Each e In archive
-                e.Extract(UnZipDir, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
+                If Path.GetFullPath(Path.Combine(UnZipDir, e.FileName)).StartsWith(Path.GetFullPath(UnZipDir) & Path.DirectorySeparatorChar) Then
+                    e.Extract(UnZipDir, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
+                End If
             Next
             completeddownload = True
         End Using
@@ -151,7 +162,11 @@ Public Class Form1
     Private Sub ColoredButton2_Click(sender As Object, e As EventArgs) Handles ColoredButton2.Click
         If versioninfo <> "" Then
             ini.PutVar("config", "version", "0")
+            ColoredButton1.Enabled = False
+            ColoredButton2.Enabled = False
             processversion(versioninfo)
+            ColoredButton1.Enabled = True
+            ColoredButton2.Enabled = True
         End If
     End Sub
 

@@ -52,23 +52,25 @@ Public Class Form1
 
     Private currentname As String = ""
 
+    Private downloaderror As Exception
+
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ini = New TextStream(My.Application.Info.DirectoryPath & "\config.ini")
         Me.Text = xml.ReadNode("gamename")
 
 
         Try
-            Dim fstream As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\" & confxml.ReadNode("MenuBG"), FileMode.Open, FileAccess.Read)
-            Me.BackgroundImage = Image.FromStream(fstream)
-            fstream.Close()
+            Using fstream As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\" & confxml.ReadNode("MenuBG"), FileMode.Open, FileAccess.Read)
+                Me.BackgroundImage = Image.FromStream(fstream)
+            End Using
 
-            Dim fstream2 As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\event3responses.png", FileMode.Open, FileAccess.Read)
-            Me.Panel1.BackgroundImage = Image.FromStream(fstream2)
-            fstream2.Close()
+            Using fstream2 As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\event3responses.png", FileMode.Open, FileAccess.Read)
+                Me.Panel1.BackgroundImage = Image.FromStream(fstream2)
+            End Using
 
-            Dim fstream3 As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\" & confxml.ReadNode("Logo"), FileMode.Open, FileAccess.Read)
-            Me.LogoP.Image = Image.FromStream(fstream3)
-            fstream3.Close()
+            Using fstream3 As FileStream = New FileStream(My.Application.Info.DirectoryPath & "\Resources\gui\" & confxml.ReadNode("Logo"), FileMode.Open, FileAccess.Read)
+                Me.LogoP.Image = Image.FromStream(fstream3)
+            End Using
 
             Me.ForeColor = Color.FromName(ini.GetVar("config", "fontcolor"))
             ColoredProgressBar2.BackColor = Color.FromName(ini.GetVar("config", "backcolor1"))
@@ -103,11 +105,15 @@ Public Class Form1
 
     Private Sub cinfo_DownloadStringCompleted(sender As Object, e As System.Net.DownloadStringCompletedEventArgs) _
         Handles cinfo.DownloadStringCompleted
-        News.Text = e.Result
+        News.Text = If(e.Error Is Nothing, e.Result, e.Error.Message)
     End Sub
 
     Private Sub cversion_DownloadStringCompleted(sender As Object, e As System.Net.DownloadStringCompletedEventArgs) _
         Handles cversion.DownloadStringCompleted
+        If e.Error IsNot Nothing Then
+            Info.Text = e.Error.Message
+            Return
+        End If
         processversion(e.Result)
         ColoredButton1.Enabled = True
         ColoredButton2.Enabled = True
@@ -120,26 +126,29 @@ Public Class Form1
         Dim myversion As String = ini.GetVar("config", "version")
         Dim tags As String() = text.Split(New [Char]() {";"c})
         ColoredProgressBar2.Maximum = tags.Count()
+        ColoredProgressBar2.Value = 0
+        downloaderror = Nothing
         For Each line In tags
             If line.ToLower().Trim().Trim(Environment.NewLine).StartsWith("unzip|") Then
                 Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If myversion < ccc(1) Then
+                If Val(myversion) < Val(ccc(1)) Then
                     completeddownload = False
                     cdownloader.DownloadFileAsync(New Uri(ccc(2)), My.Application.Info.DirectoryPath & "\download.zip")
                     currentname = ccc(2).Substring(ccc(2).LastIndexOf("/") + 1)
                     While completeddownload = False
                         Application.DoEvents()
                     End While
+                    If downloaderror IsNot Nothing Then Exit For
                 End If
             ElseIf line.ToLower().Trim().StartsWith("setversion|") Then
                 Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If myversion < ccc(1) Then
+                If Val(myversion) < Val(ccc(1)) Then
                     myversion = ccc(1)
                     ini.PutVar("config", "version", myversion)
                 End If
             ElseIf line.ToLower().Trim().StartsWith("setip|") Then
                 Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If myversion < ccc(1) Then
+                If Val(myversion) < Val(ccc(1)) Then
                     confxml.WriteNode("Host", ccc(2))
                 End If
             ElseIf line.ToLower().Trim().StartsWith("//") Then
@@ -147,7 +156,7 @@ Public Class Form1
             End If
             ColoredProgressBar2.Value += 1
         Next
-        Info.Text = "Done"
+        Info.Text = If(downloaderror Is Nothing, "Done", downloaderror.Message)
         ExitButton.Enabled = True
     End Sub
 
@@ -163,7 +172,8 @@ Public Class Form1
         Handles cdownloader.DownloadFileCompleted
         completeddownload = True
         cdownloader.Dispose()
-        Unzip()
+        downloaderror = e.Error
+        If e.Error Is Nothing Then Unzip()
     End Sub
 
     Private Sub Unzip()
@@ -174,7 +184,9 @@ Public Class Form1
             AddHandler zip1.ExtractProgress, AddressOf MyExtractProgress
             Dim e As ZipEntry
             For Each e In zip1
-                e.Extract(sDestination, ExtractExistingFileAction.OverwriteSilently)
+                If Path.GetFullPath(Path.Combine(sDestination, e.FileName)).StartsWith(Path.GetFullPath(sDestination) & Path.DirectorySeparatorChar) Then
+                    e.Extract(sDestination, ExtractExistingFileAction.OverwriteSilently)
+                End If
             Next
         End Using
         completeddownload = True
@@ -205,7 +217,11 @@ Public Class Form1
         If versioninfo = "" Then
         Else
             ini.PutVar("config", "version", "0")
+            ColoredButton1.Enabled = False
+            ColoredButton2.Enabled = False
             processversion(versioninfo)
+            ColoredButton1.Enabled = True
+            ColoredButton2.Enabled = True
         End If
     End Sub
 

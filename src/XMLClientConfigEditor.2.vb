@@ -25,10 +25,16 @@ Public Class XMLClientConfigEditor
 
     Public Sub WriteNode(ID As String, text As String)
         ' Replaces every literal "<ID>value</ID>" match; elements with attributes or other spacing
-        ' never match, so the file is rewritten unchanged.
-        Dim newFileText As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<" & ID & ">" & ReadNode(ID) & "</" & ID & ">", "<" & ID & ">" & text & "</" & ID & ">")
+        ' never match, so the file is rewritten unchanged. The old and the new value are matched and
+        ' written escaped.
+        Dim newFileText As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<" & ID & ">" & Escape(ReadNode(ID)) & "</" & ID & ">", "<" & ID & ">" & Escape(text) & "</" & ID & ">")
         My.Computer.FileSystem.WriteAllText(_File, newFileText, False)
     End Sub
+
+    ' The text as XML element content, with &, < and > written as entities.
+    Private Function Escape(text As String) As String
+        Return If(text, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
     Private Function GetAllText()
         Return IO.File.ReadAllText(_File)

@@ -27,14 +27,19 @@ Public Class XMLClientConfigEditor
     End Function
 
     ''' <summary>
-    ''' Matches only the literal "&lt;ID&gt;old&lt;/ID&gt;" text, so attributes or escaped
-    ''' characters leave the file unchanged; text goes in unescaped.
+    ''' Matches only the literal "&lt;ID&gt;old&lt;/ID&gt;" text, so attributes leave the file
+    ''' unchanged; the old and the new text are matched and written escaped.
     ''' </summary>
     Public Sub WriteNode(ByVal ID As String, ByVal text As String)
-        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<" & ID & ">" & ReadNode(ID) & "</" & ID & ">", "<" & ID & ">" & text & "</" & ID & ">")
+        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<" & ID & ">" & Escape(ReadNode(ID)) & "</" & ID & ">", "<" & ID & ">" & Escape(text) & "</" & ID & ">")
         My.Computer.FileSystem.WriteAllText(_File, contents, False)
 
     End Sub
+
+    ' The text as XML element content, with &, < and > written as entities.
+    Private Function Escape(ByVal text As String) As String
+        Return If(text, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
     Private Function GetAllText()
 

@@ -37,11 +37,17 @@ Public Class XMLLangEditor
     Public Sub WriteNode(ID As String, text As String)
 
         ' Only the literal form <string id="ID">current text</string> is matched; every such
-        ' occurrence is replaced, and if none match, the file is rewritten unchanged.
-        Dim _newContents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<string id=" & Chr(34) & ID & Chr(34) & ">" & ReadNode(ID) & "</string>", "<string id=" & Chr(34) & ID & Chr(34) & ">" & text & "</string>")
+        ' occurrence is replaced, and if none match, the file is rewritten unchanged. The old and the
+        ' new text are matched and written escaped.
+        Dim _newContents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<string id=" & Chr(34) & ID & Chr(34) & ">" & Escape(ReadNode(ID)) & "</string>", "<string id=" & Chr(34) & ID & Chr(34) & ">" & Escape(text) & "</string>")
         My.Computer.FileSystem.WriteAllText(_File, _newContents, False)
 
     End Sub
+
+    ' The text as XML element content, with &, < and > written as entities.
+    Private Function Escape(text As String) As String
+        Return If(text, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
     Private Function GetAllText()
 

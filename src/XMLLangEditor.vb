@@ -32,11 +32,16 @@ Public Class XMLLangEditor
 
     Public Sub WriteNode(ByVal ID As String, ByVal text As String)
         ' Only matches a tag spelled exactly <string id="ID"> with no other attributes; every such
-        ' occurrence is replaced.
-        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<string id=""" & ID & """>" & ReadNode(ID) & "</string>", "<string id=""" & ID & """>" & text & "</string>")
+        ' occurrence is replaced. The old and the new text are matched and written escaped.
+        Dim contents As String = My.Computer.FileSystem.ReadAllText(_File).Replace("<string id=""" & ID & """>" & Escape(ReadNode(ID)) & "</string>", "<string id=""" & ID & """>" & Escape(text) & "</string>")
         My.Computer.FileSystem.WriteAllText(_File, contents, False)
 
     End Sub
+
+    ' The text as XML element content, with &, < and > written as entities.
+    Private Function Escape(ByVal text As String) As String
+        Return If(text, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
+    End Function
 
     Private Function GetAllText()
 

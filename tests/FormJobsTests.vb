@@ -41,12 +41,12 @@ Public Class FormJobsTests
     Private ReadOnly dir As String = AppDomain.CurrentDomain.BaseDirectory
     Private ReadOnly data As String = Path.Combine(dir, "data")
 
-    ' Shows a new launcher and pumps its events until the manifest is processed.
+    ' Shows a new launcher and pumps its events until the manifest is processed, or its download failed.
     Private Shared Function OpenLauncher() As Form1
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim form As New Form1()
         form.Show()
-        Pump(Function() form.Info.Text = "Done")
+        Pump(Function() form.ExitButton.Enabled AndAlso form.Info.Text <> "Info")
         Return form
     End Function
 
@@ -69,6 +69,13 @@ Public Class FormJobsTests
 
     Private Function Version() As String
         Return New TextStream(Path.Combine(dir, "config.ini")).GetVar("config", "version")
+    End Function
+
+    ' Sets config.ini's key to value, and gives back the value it had.
+    Private Function SetConfig(ByVal key As String, ByVal value As String) As String
+        Dim ini As New TextStream(Path.Combine(dir, "config.ini"))
+        SetConfig = ini.GetVar("config", key)
+        ini.PutVar("config", key, value)
     End Function
 
     <Fact>
@@ -120,15 +127,43 @@ Public Class FormJobsTests
             Pump(Function() form.News.Text <> "Nothing")
             Assert.Equal(File.ReadAllText(Path.Combine(ServerFixture.Repo, "stubs", "server", "news.txt")), form.News.Text)
         End Using
+        ' When the server answers with an error, the news panel and Info show it, and the window stays open.
+        Dim newsurl As String = SetConfig("newsurl", "http://127.0.0.1:8765/missing-news.txt")
+        Dim mainfileurl As String = SetConfig("mainfileurl", "http://127.0.0.1:8765/missing-manifest.txt")
+        Try
+            Using form As Form1 = OpenLauncher()
+                Pump(Function() form.News.Text <> "Nothing")
+                Assert.Contains("404", form.News.Text)
+                Assert.Contains("404", form.Info.Text)
+                Assert.False(form.IsDisposed OrElse form.ColoredButton1.Enabled)
+            End Using
+        Finally
+            SetConfig("newsurl", newsurl)
+            SetConfig("mainfileurl", mainfileurl)
+        End Try
     End Sub
 
     <Fact>
     Public Sub UpdateUnpacksNewerZipsAndStoresVersionAndHost()
         Dim config As New XMLClientConfigEditor(Path.Combine(dir, "Resources", "Config.xml"))
-        Call New TextStream(Path.Combine(dir, "config.ini")).PutVar("config", "version", "0")
         config.WriteNode("Host", "localhost")
+        ' A zip that the server lacks stops the update before the version is stored, and Info shows why.
+        Dim zip As String = Path.Combine(ServerFixture.Repo, "stubs", "server", "game2.zip")
+        SetConfig("version", "0")
+        DeleteGameFiles()
+        File.Move(zip, zip & ".away")
+        Try
+            Using form As Form1 = OpenLauncher()
+                Assert.True(File.Exists(Path.Combine(data, "level1.dat")))
+                Assert.Equal("0", Version())
+                Assert.Contains("404", form.Info.Text)
+            End Using
+        Finally
+            File.Move(zip & ".away", zip)
+        End Try
         DeleteGameFiles()
         Using form As Form1 = OpenLauncher()
+            Assert.Equal("Done", form.Info.Text)
             Assert.True(File.Exists(Path.Combine(data, "level1.dat")) AndAlso File.Exists(Path.Combine(data, "level2.dat")))
             Assert.False(File.Exists(Path.Combine(dir, "download.zip")))
             Assert.Equal("2", Version())
@@ -136,10 +171,12 @@ Public Class FormJobsTests
             Assert.Equal(5, form.ColoredProgressBar2.Value)
             Assert.True(form.ColoredButton1.Enabled AndAlso form.ColoredButton2.Enabled AndAlso form.ExitButton.Enabled)
         End Using
-        ' A start at the stored version fetches nothing.
+        ' A start at a stored version of more digits than the manifest's fetches nothing and keeps it.
+        SetConfig("version", "10")
         DeleteGameFiles()
         Using form As Form1 = OpenLauncher()
             Assert.False(Directory.Exists(data))
+            Assert.Equal("10", Version())
         End Using
     End Sub
 
@@ -147,7 +184,11 @@ Public Class FormJobsTests
     Public Sub RepairFetchesEveryZipAgain()
         Using form As Form1 = OpenLauncher()
             DeleteGameFiles()
+            ' Repair and Start Game stay disabled while the repair runs.
+            Dim busyEnabled As Boolean = False
+            AddHandler form.Info.TextChanged, Sub() busyEnabled = busyEnabled OrElse form.ColoredButton1.Enabled OrElse form.ColoredButton2.Enabled
             Click(form.ColoredButton2)
+            Assert.False(busyEnabled)
             Assert.True(File.Exists(Path.Combine(data, "level1.dat")) AndAlso File.Exists(Path.Combine(data, "level2.dat")))
             Assert.Equal("2", Version())
         End Using

@@ -18,6 +18,11 @@ Public Class PartsTests
         editor.WriteNode("gamename", "New")
         Assert.Equal("New", editor.ReadNode("gamename"))
         Assert.Equal("Other", editor.ReadNode("other"))
+        ' Text with XML's special characters is written escaped, and can be written over again.
+        editor.WriteNode("gamename", "Cats & <Dogs>")
+        Assert.Equal("Cats & <Dogs>", editor.ReadNode("gamename"))
+        editor.WriteNode("gamename", "New")
+        Assert.Equal("New", editor.ReadNode("gamename"))
     End Sub
 
     <Fact>
@@ -28,6 +33,11 @@ Public Class PartsTests
         editor.WriteNode("Host", "localhost")
         Assert.Equal("localhost", editor.ReadNode("Host"))
         Assert.Equal("bg.png", editor.ReadNode("MenuBG"))
+        ' Text with XML's special characters is written escaped, and can be written over again.
+        editor.WriteNode("Host", "a&b<c>")
+        Assert.Equal("a&b<c>", editor.ReadNode("Host"))
+        editor.WriteNode("Host", "localhost")
+        Assert.Equal("localhost", editor.ReadNode("Host"))
     End Sub
 
     <Fact>
