@@ -73,32 +73,32 @@ Public Class Form1
     End Sub
 
     Private Sub processversion(text As String)
-        Dim cversion As String = ini.GetVar("config", "version")
-        Dim download As String() = text.Split(";")
-        ColoredProgressBar2.Maximum = download.Count
+        Dim myversion As String = ini.GetVar("config", "version")
+        Dim tags As String() = text.Split(";")
+        ColoredProgressBar2.Maximum = tags.Count
         ColoredProgressBar2.Value = 0
         downloaderror = Nothing
-        For Each fl In download
-            If fl.ToLower().Trim().Trim(Environment.NewLine).StartsWith("unzip|") Then
-                Dim splits As String() = fl.Split("|"c)
-                If Val(cversion) < Val(splits(1)) Then
+        For Each line In tags
+            If line.ToLower().Trim().Trim(Environment.NewLine).StartsWith("unzip|") Then
+                Dim fields As String() = line.Split("|"c)
+                If Val(myversion) < Val(fields(1)) Then
                     completeddownload = False
-                    cdownloader.DownloadFileAsync(New Uri(splits(2)), My.Application.Info.DirectoryPath & "\download.zip")
-                    currentname = splits(2).Substring(splits(2).LastIndexOf("/") + 1)
+                    cdownloader.DownloadFileAsync(New Uri(fields(2)), My.Application.Info.DirectoryPath & "\download.zip")
+                    currentname = fields(2).Substring(fields(2).LastIndexOf("/") + 1)
 
                     Do Until completeddownload = True
                         Windows.Forms.Application.DoEvents()
                     Loop
                     If downloaderror IsNot Nothing Then Exit For
                 End If
-            ElseIf fl.ToLower().Trim().StartsWith("setversion|") Then
-                Dim splits As String() = fl.Split("|"c)
-                If Val(cversion) < Val(splits(1)) Then
-                    cversion = splits(1)
-                    ini.PutVar("config", "version", cversion)
+            ElseIf line.ToLower().Trim().StartsWith("setversion|") Then
+                Dim fields As String() = line.Split("|"c)
+                If Val(myversion) < Val(fields(1)) Then
+                    myversion = fields(1)
+                    ini.PutVar("config", "version", myversion)
 
                 End If
-            ElseIf fl.ToLower().Trim().StartsWith("//") Then
+            ElseIf line.ToLower().Trim().StartsWith("//") Then
 
             End If
             ColoredProgressBar2.Value += 1

@@ -130,26 +130,26 @@ Public Class Form1
         downloaderror = Nothing
         For Each line In tags
             If line.ToLower().Trim().Trim(Environment.NewLine).StartsWith("unzip|") Then
-                Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If Val(myversion) < Val(ccc(1)) Then
+                Dim fields As String() = line.Split(New [Char]() {"|"c})
+                If Val(myversion) < Val(fields(1)) Then
                     completeddownload = False
-                    cdownloader.DownloadFileAsync(New Uri(ccc(2)), My.Application.Info.DirectoryPath & "\download.zip")
-                    currentname = ccc(2).Substring(ccc(2).LastIndexOf("/") + 1)
+                    cdownloader.DownloadFileAsync(New Uri(fields(2)), My.Application.Info.DirectoryPath & "\download.zip")
+                    currentname = fields(2).Substring(fields(2).LastIndexOf("/") + 1)
                     While completeddownload = False
                         Application.DoEvents()
                     End While
                     If downloaderror IsNot Nothing Then Exit For
                 End If
             ElseIf line.ToLower().Trim().StartsWith("setversion|") Then
-                Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If Val(myversion) < Val(ccc(1)) Then
-                    myversion = ccc(1)
+                Dim fields As String() = line.Split(New [Char]() {"|"c})
+                If Val(myversion) < Val(fields(1)) Then
+                    myversion = fields(1)
                     ini.PutVar("config", "version", myversion)
                 End If
             ElseIf line.ToLower().Trim().StartsWith("setip|") Then
-                Dim ccc As String() = line.Split(New [Char]() {"|"c})
-                If Val(myversion) < Val(ccc(1)) Then
-                    confxml.WriteNode("Host", ccc(2))
+                Dim fields As String() = line.Split(New [Char]() {"|"c})
+                If Val(myversion) < Val(fields(1)) Then
+                    confxml.WriteNode("Host", fields(2))
                 End If
             ElseIf line.ToLower().Trim().StartsWith("//") Then
                 Debug.WriteLine(line)
@@ -180,10 +180,10 @@ Public Class Form1
         Dim filesource As String = My.Application.Info.DirectoryPath & "\download.zip"
         Dim sDestination As String = My.Application.Info.DirectoryPath
 
-        Using zip1 As ZipFile = ZipFile.Read(filesource)
-            AddHandler zip1.ExtractProgress, AddressOf MyExtractProgress
+        Using archive As ZipFile = ZipFile.Read(filesource)
+            AddHandler archive.ExtractProgress, AddressOf MyExtractProgress
             Dim e As ZipEntry
-            For Each e In zip1
+            For Each e In archive
                 If Path.GetFullPath(Path.Combine(sDestination, e.FileName)).StartsWith(Path.GetFullPath(sDestination) & Path.DirectorySeparatorChar) Then
                     e.Extract(sDestination, ExtractExistingFileAction.OverwriteSilently)
                 End If
