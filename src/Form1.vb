@@ -92,10 +92,8 @@ Public Class Form1
         End Try
 
 
-        Dim curl As Uri = New Uri(ini.GetVar("config", "newsurl"))
-        cinfo.DownloadStringAsync(curl)
-        Dim curlversion As Uri = New Uri(ini.GetVar("config", "mainfileurl"))
-        cversion.DownloadStringAsync(curlversion)
+        cinfo.DownloadStringAsync(New Uri(ini.GetVar("config", "newsurl")))
+        cversion.DownloadStringAsync(New Uri(ini.GetVar("config", "mainfileurl")))
 
     End Sub
 

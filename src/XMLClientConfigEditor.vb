@@ -18,8 +18,7 @@ Public Class XMLClientConfigEditor
             Using xml = XmlReader.Create(reader)
                 While xml.Read()
                     If xml.IsStartElement(ID) Then
-                        Dim langID As String = xml.ReadElementContentAsString()
-                        Return langID
+                        Return xml.ReadElementContentAsString()
                     End If
                 End While
             End Using

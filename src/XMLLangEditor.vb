@@ -19,10 +19,8 @@ Public Class XMLLangEditor
             Using xml = XmlReader.Create(reader)
                 While xml.Read()
                     If xml.IsStartElement("string") Then
-                        Dim langid As String = xml.GetAttribute("id")
-                        If langid = ID Then
-                            Dim data As String = xml.ReadElementContentAsString()
-                            Return data
+                        If xml.GetAttribute("id") = ID Then
+                            Return xml.ReadElementContentAsString()
                         End If
                     End If
                 End While
