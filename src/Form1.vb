@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Net
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 Imports ArchaicSoft.Framework.IO
 Imports Ionic.Zip
 Public Class Form1
@@ -228,7 +227,7 @@ Public Class Form1
         Me.Close()
     End Sub
 
-    Private Sub ExitButton_Click_1(sender As Object, e As EventArgs) Handles ExitButton.Click
+    Private Sub ExitButton_Click(sender As Object, e As EventArgs) Handles ExitButton.Click
         Me.Close()
     End Sub
 
